@@ -1,6 +1,7 @@
 Public Class Form1
 
-    Private Sub Form_Load()
+    Private Sub Form_Load() _
+        Handles Me.Load
         cnt1 = 0
         cnt2 = 0
         cnt3 = 0

@@ -22,7 +22,7 @@ Imports System.Threading.Interlocked
 ''' </summary>
 Module Module1
 
-    Public cnt1 As Long, cnt2 As Long, cnt3 As Long, cnt4 As Long, cnt5 As Long, cnt6 As Long, lrecl As Long
+    Public cnt1 As Long, cnt2 As Long, cnt3 As Long, cnt4 As Long, cnt5 As Long, cnt6 As Long, cnt7 As Long, lrecl As Long
     Public sw1 As Long, sw2 As Long, sw3 As Long, sw4 As Long
     Public a As Long, b As Long, c As Long, d As Long, e As Long, f As Long, g As Long, h As Long
     Public rec1S As String, rec2S As String, rec3S As String, rec4S As String
