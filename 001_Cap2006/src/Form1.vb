@@ -391,8 +391,7 @@ erroris1:
         fs1.WriteLine(temp3)
 
         j = ListBox2.Items.Count - 1
-        ' Starts at 1, so ListBox2 item 0 is not written.
-        For i = 1 To j
+        For i = 0 To j
             temp1 = ListBox2.Items.Item(i)
             fs1.WriteLine(temp1)
         Next

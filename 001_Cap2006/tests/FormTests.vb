@@ -6,9 +6,7 @@ Public Class FormTests
 
     <Fact>
     Public Sub LaunchShowsNoFolderPrompt()
-        FileNameS = ""
-        Using form As New Form1
-            form.Show()
+        Using form = Launch()
             Assert.Equal("No folder selected.", form.TextBox6.Text)
         End Using
     End Sub
