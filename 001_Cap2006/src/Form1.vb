@@ -778,7 +778,6 @@ erroris1:
 
     Private Sub ctcap()
         ctcap2()    'reads ctcap.txt data
-        Process1()  'assigns rec2 for db1 and all other files
         Alarmout1()
     End Sub
 

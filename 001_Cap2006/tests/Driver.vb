@@ -1,3 +1,5 @@
+Imports Xunit
+
 ' Drives Form1 as a user does: one run of the program, the open dialog answered, meter folders to pick from.
 Module Driver
 
@@ -54,6 +56,12 @@ Module Driver
     ' A ct.dat line as InitSetup2 lays it out, with circuit n's low and high limits.
     Function CtLine(n As Integer, low As Integer, high As Integer) As String
         Return String.Format("{0,3} -{1,20},0020,1.00,120,{2:000},{3:000}", n, "", low, high)
+    End Function
+
+    ' The file in which stubs/meter keeps what the meter received. A test that opens a port runs only inside it.
+    Function MeterReceived() As String
+        MeterReceived = Environment.GetEnvironmentVariable("METER_RECEIVED")
+        If MeterReceived Is Nothing Then Assert.Fail("This test opens a serial port: run it inside stubs/meter.")
     End Function
 
 End Module
