@@ -12,8 +12,9 @@ Module Driver
     ' Form1 shown as a new run of the program shows it, with Module1 as it is at the start of a run.
     Function Launch() As Form1
         For Each field In GetType(Module1).GetFields()
-            If field.FieldType.IsArray Then
-                Array.Clear(CType(field.GetValue(Nothing), Array), 0, CType(field.GetValue(Nothing), Array).Length)
+            Dim values = TryCast(field.GetValue(Nothing), Array)
+            If values IsNot Nothing Then
+                Array.Clear(values, 0, values.Length)
             Else
                 field.SetValue(Nothing, Nothing)
             End If
