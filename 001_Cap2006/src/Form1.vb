@@ -365,6 +365,8 @@ erroris1:
 
         Dim fso As Object
         Dim fs1 As Object
+        ' The items already written to alarmlog.txt by an earlier call.
+        Static written As Integer
 
         temp2 = FileNameS & "alarmlog.txt"
         fso = CreateObject("Scripting.FileSystemObject")
@@ -391,10 +393,11 @@ erroris1:
         fs1.WriteLine(temp3)
 
         j = ListBox2.Items.Count - 1
-        For i = 0 To j
+        For i = written To j
             temp1 = ListBox2.Items.Item(i)
             fs1.WriteLine(temp1)
         Next
+        written = j + 1
 
         fs1.Close()
 
@@ -413,12 +416,10 @@ erroris1:
         Dim temp2 As String
         temp2 = FileName2 + "parm.txt"
 
-        ' OpenOrCreate creates an empty parm.txt when none exists, so a missing file is not
-        ' reported as missing.
-        fsi = New IO.FileStream(temp2, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
+        On Error GoTo erroris1
+        fsi = New IO.FileStream(temp2, IO.FileMode.Open, IO.FileAccess.ReadWrite)
         strmi = New IO.StreamReader(fsi)
         strmi.BaseStream.Seek(0, IO.SeekOrigin.Begin)
-        On Error GoTo erroris1
         ' The first line is the column ruler that InitSetup0 writes, and it is skipped.
         temp1 = strmi.ReadLine()
         parm01 = strmi.ReadLine()
@@ -428,6 +429,7 @@ erroris1:
         If CheckBox1.Checked = True Then
             ListBox2.Items.Add(" parm01 " & parm01 & "")
         End If
+        strmi.Close()
         Exit Sub
 erroris1:
         TextBox6.Text = "Problem with file parm.txt"
@@ -444,10 +446,10 @@ erroris1:
 
         temp2 = FileNameS & "micro.dat"
 
-        fsi = New IO.FileStream(temp2, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
+        On Error GoTo erroris1
+        fsi = New IO.FileStream(temp2, IO.FileMode.Open, IO.FileAccess.ReadWrite)
         strmi = New IO.StreamReader(fsi)
         strmi.BaseStream.Seek(0, IO.SeekOrigin.Begin)
-        On Error GoTo erroris1
         ' Line layout is SCAL, SCA2, PRICE and COL, then three lines of four values starting at
         ' columns 1, 15, 29 and 42, as InitSetup1 lays them out.
         temp1 = strmi.ReadLine()
@@ -473,6 +475,7 @@ erroris1:
         If CheckBox1.Checked = True Then
             ListBox2.Items.Add(" Scal " & SCAL & "")
         End If
+        strmi.Close()
         Exit Sub
 erroris1:
         TextBox6.Text = "Problem with file micro.dat"
@@ -487,10 +490,10 @@ erroris1:
 
         temp2 = FileNameS & "ct.dat"
 
-        fsi = New IO.FileStream(temp2, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
+        On Error GoTo erroris1
+        fsi = New IO.FileStream(temp2, IO.FileMode.Open, IO.FileAccess.ReadWrite)
         strmi = New IO.StreamReader(fsi)
         strmi.BaseStream.Seek(0, IO.SeekOrigin.Begin)
-        On Error GoTo erroris1
         For x = 1 To 16
             rec4S = strmi.ReadLine
             ' Columns match the lines InitSetup2 writes. For the default line, BK = 20, PF = 1, LV
@@ -507,6 +510,7 @@ erroris1:
         If CheckBox1.Checked = True Then
             ListBox2.Items.Add(" CKTS " & CKTS(1) & "")
         End If
+        strmi.Close()
         Exit Sub
 erroris1:
         TextBox6.Text = "Problem with file ct.dat"
@@ -520,14 +524,15 @@ erroris1:
 
         temp2 = FileNameS & "micro.txt"
 
-        fsi = New IO.FileStream(temp2, IO.FileMode.OpenOrCreate, IO.FileAccess.ReadWrite)
+        On Error GoTo erroris1
+        fsi = New IO.FileStream(temp2, IO.FileMode.Open, IO.FileAccess.ReadWrite)
         strmi = New IO.StreamReader(fsi)
         strmi.BaseStream.Seek(0, IO.SeekOrigin.Begin)
-        On Error GoTo erroris1
         CoNameS = strmi.ReadLine
         If CheckBox1.Checked = True Then
             ListBox2.Items.Add(" CoNameS " & CoNameS & "")
         End If
+        strmi.Close()
         Exit Sub
 erroris1:
         TextBox6.Text = "Problem with file micro.txt"
@@ -722,7 +727,7 @@ erroris1:
             End If
         Next
 
-        If j < 1 Then
+        If k < 1 Then
             TextBox6.Text = "No folder selected." : Exit Sub
         End If
 
@@ -826,7 +831,8 @@ erroris1:
                     sw1 = 0 : sw3 = 1 : Label3.Text = "mMI"
                 End If
             End If
-            Process1() : cnt4 = Val(TextBox7.Text)
+            If Trim(Mid(c1S, 1, 3)) <> "eof" Then Process1()
+            cnt4 = Val(TextBox7.Text)
             If Trim(Mid(c1S, 1, 3)) = "eof" Then i = 1
             If j > 16 Then i = 1
             If i = 1 Then
@@ -884,6 +890,7 @@ erroris1:
 
         If port(1) = "" Then
             ListBox2.Items.Add("No port available")
+            cnt4 = 0
             Exit Sub
         End If
 

@@ -21,6 +21,16 @@ Public Class CaptureFileTests
             Assert.Equal(12.75, SCAL)
             Assert.Equal("P1", parm01)
         End Using
+        Dim inRoot = Path.Combine(Path.GetPathRoot(folder), Path.GetRandomFileName())
+        File.WriteAllText(inRoot, "")
+        Try
+            Using form = Launch()
+                Start(form, inRoot)
+                Assert.Null(FileNameS)
+            End Using
+        Finally
+            File.Delete(inRoot)
+        End Try
     End Sub
 
     <Fact>
@@ -37,10 +47,13 @@ Public Class CaptureFileTests
             Assert.Equal(16, File.ReadAllLines(Path.Combine(folder, "testct.dat")).Count(Function(line) line.EndsWith(",000,999                       .")))
             Assert.StartsWith(" 12.75", File.ReadAllText(Path.Combine(folder, "testmicro.dat")))
             Assert.Contains("Voltronics Corp.", File.ReadAllLines(Path.Combine(folder, "testmicro.txt"))(0))
+            form.CheckBox1.Checked = False
+            form.Button5.PerformClick()
+            Assert.Equal(File.ReadAllText(Path.Combine(folder, "testct.dat")), File.ReadAllText(Path.Combine(folder, "ct.dat")))
         End Using
     End Sub
 
-    ' Type 1 or Type 2 pressed twice: the format, then a batch; mm.db1's record holds circuit n in slot n.
+    ' Type 1 or Type 2 pressed three times: the format, then two batches; mm.db1's record holds circuit n in slot n.
     Private Sub AssertTypeWritesOneBatch(button As Func(Of Form1, Button), eight As Boolean, label As String, width As Integer)
         Dim folder = NewFolder()
         WriteCtcap(folder, eight)
@@ -57,11 +70,11 @@ Public Class CaptureFileTests
             For n = 1 To 16
                 Assert.Equal(Reading(n, eight), Mid(record, 20 + (n - 1) * width, width - 1))
             Next
-            Assert.Equal(String.Join(vbCrLf, Circuits.Select(Function(n) Reading(n, eight))) & vbCrLf & vbCrLf, File.ReadAllText(Path.Combine(folder, "ct.cap")))
             Assert.Equal(16, File.ReadAllLines(Path.Combine(folder, "micro2.cap")).Count(Function(line) line <> ""))
             Dim usage = File.ReadAllText(Path.Combine(folder, "usage.cap")).Length
             button(form).PerformClick()
             Assert.Equal("0", form.TextBox7.Text)
+            Assert.Equal(String.Join(vbCrLf, Circuits.Select(Function(n) Reading(n, eight))) & vbCrLf & vbCrLf, File.ReadAllText(Path.Combine(folder, "ct.cap")))
             Assert.True(File.ReadAllText(Path.Combine(folder, "usage.cap")).Length > usage)
         End Using
     End Sub
@@ -92,6 +105,21 @@ Public Class CaptureFileTests
             Dim log = File.ReadAllLines(Path.Combine(folder, "alarmlog.txt"))
             Assert.Contains(alarms(0), log)
             Assert.Contains(alarms(1), log)
+            form.Button2.PerformClick()
+            Assert.Equal(form.ListBox2.Items.Cast(Of String)(), File.ReadAllLines(Path.Combine(folder, "alarmlog.txt")).Where(Function(line) line <> ""))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TypeStopsAtTheEofLine()
+        Dim folder = NewFolder()
+        File.WriteAllLines(Path.Combine(folder, "ctcap.txt"), {"sync", Reading(9, False), Reading(3, False), "eof"})
+        Using form = Launch()
+            Start(form, Path.Combine(folder, "ctcap.txt"))
+            form.Button2.PerformClick()
+            form.Button2.PerformClick()
+            Assert.Equal(2L, cnt1)
+            Assert.NotEqual("Problem with file ctcap.txt - eof", form.TextBox6.Text)
         End Using
     End Sub
 

@@ -65,14 +65,16 @@ Module Module1
                     eoj = 1
                     Exit Do
                 End If
-                ' ReadLine throws TimeoutException after the 500 ms ReadTimeout; ignoring it lets
-                ' the loop check eoj again instead of blocking forever.
+                ' ReadLine throws TimeoutException after the 500 ms ReadTimeout, and the loop goes
+                ' on waiting; once lines have come in, a timeout with nothing waiting means the
+                ' meter has stopped sending, and the lines read so far are written.
                 Try
                     st1 = comport1.ReadLine
                     Console.WriteLine(st1)
                     j = j + 1
                     st2(j) = st1
                 Catch ex As TimeoutException
+                    If j > 0 And comport1.BytesToRead = 0 Then eoj = 1
                 End Try
             Loop
             Out1()
