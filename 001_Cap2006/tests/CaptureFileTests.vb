@@ -54,7 +54,7 @@ Public Class CaptureFileTests
     End Sub
 
     ' Type 1 or Type 2 pressed three times: the format, then two batches; mm.db1's record holds circuit n in slot n.
-    Private Sub AssertTypeWritesOneBatch(button As Func(Of Form1, Button), eight As Boolean, label As String, width As Integer)
+    Private Sub AssertTypeWritesBatches(button As Func(Of Form1, Button), eight As Boolean, label As String, width As Integer)
         Dim folder = NewFolder()
         WriteCtcap(folder, eight)
         Using form = Launch()
@@ -81,12 +81,12 @@ Public Class CaptureFileTests
 
     <Fact>
     Public Sub Type1WritesFourFieldBatch()
-        AssertTypeWritesOneBatch(Function(form) form.Button2, False, "mMI", 19)
+        AssertTypeWritesBatches(Function(form) form.Button2, False, "mMI", 19)
     End Sub
 
     <Fact>
     Public Sub Type2WritesEightFieldBatch()
-        AssertTypeWritesOneBatch(Function(form) form.Button3, True, "mMII", 41)
+        AssertTypeWritesBatches(Function(form) form.Button3, True, "mMII", 41)
     End Sub
 
     <Fact>

@@ -4,18 +4,22 @@ Imports Xunit
 ' The console reader, from the meter that stubs/meter stands in for.
 Public Class ReaderTests
 
-    ' The meter's readings, and a new working folder: a test that opens a port runs only inside stubs/meter.
-    Private Shared Function Meter(ByRef folder As String) As String
-        Meter = Environment.GetEnvironmentVariable("METER_READINGS")
-        If Meter Is Nothing Then Assert.Fail("This test opens a serial port: run it inside stubs/meter.")
-        folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(folder)
+    ' The lines that stubs/meter sends. A test that opens a port runs only inside it.
+    Private Shared Function MeterReadings() As String
+        MeterReadings = Environment.GetEnvironmentVariable("METER_READINGS")
+        If MeterReadings Is Nothing Then Assert.Fail("This test opens a serial port: run it inside stubs/meter.")
+    End Function
+
+    ' A new working folder in the temp folder.
+    Private Shared Function NewFolder() As String
+        NewFolder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(NewFolder)
     End Function
 
     <Fact>
     Public Sub MainWritesSeventeenMeterLines()
-        Dim folder As String = Nothing
-        Dim readings = Meter(folder)
+        Dim readings = MeterReadings()
+        Dim folder = NewFolder()
         Directory.SetCurrentDirectory(folder)
         Module1.Main()
         Dim lines = File.ReadAllLines("ctcap.txt")
@@ -26,8 +30,8 @@ Public Class ReaderTests
     ' A meter that sends three lines and falls silent: stubs/meter again, reading its lines from a pipe this test holds open.
     <Fact>
     Public Sub MainStopsWhenTheMeterFallsSilent()
-        Dim folder As String = Nothing
-        Dim sent = File.ReadAllLines(Meter(folder)).Take(3)
+        Dim sent = File.ReadAllLines(MeterReadings()).Take(3)
+        Dim folder = NewFolder()
         Dim stubs = AppDomain.CurrentDomain.BaseDirectory
         Do Until File.Exists(Path.Combine(stubs, "stubs", "meter"))
             stubs = Path.GetDirectoryName(stubs)
