@@ -17,7 +17,7 @@ Module Module1
         Shared st2(17) As String
         Public Shared Sub Main()
 
-            Dim ac As String
+            Dim portName As String
             Dim port(100) As String
             Dim readThread As New Thread(AddressOf Read)
             Dim ports() As String
@@ -29,10 +29,10 @@ Module Module1
 
             ports = SerialPort.GetPortNames()
 
-            For Each ac In ports
-                Console.WriteLine("   {0}", ac)
+            For Each portName In ports
+                Console.WriteLine("   {0}", portName)
                 i = i + 1
-                port(i) = ac
+                port(i) = portName
             Next
             ' Indexing starts at 1, so an unset port(1) means no ports were found; VB treats
             ' Nothing as equal to "".
@@ -81,25 +81,21 @@ Module Module1
         End Sub
 
         Public Shared Sub Out1()
-            Dim st3 As String
-            Dim st4 As String
+            Dim eol As String
             Dim filename As String
-            Dim str As StreamWriter
-            st3 = st1
-            st4 = vbCrLf
+            Dim newStreamWriter As StreamWriter
+            eol = vbCrLf
             filename = "ctcap.txt"
             Try
-                str = New StreamWriter(filename)
+                newStreamWriter = New StreamWriter(filename)
                 i = 1
                 Do While i < 18
-                    st3 = st2(i) + st4
-                    str.Write(st3)
+                    newStreamWriter.Write(st2(i) + eol)
                     i = i + 1
                 Loop
-                str.Close()
+                newStreamWriter.Close()
             Catch ex As Exception
-                Dim error1 As Exception = ex
-                MsgBox(error1.Message)
+                MsgBox(ex.Message)
             End Try
         End Sub
 
