@@ -870,15 +870,15 @@ erroris1:
             ListBox2.Items.Add("Available Ports:")
         End If
 
-        Dim str As String
+        Dim portName As String
 
-        For Each str In System.IO.Ports.SerialPort.GetPortNames()
-            temp1 = "   {0}" & str
+        For Each portName In System.IO.Ports.SerialPort.GetPortNames()
+            temp1 = "   {0}" & portName
             If CheckBox1.Checked = True Then
                 ListBox2.Items.Add(temp1)
             End If
             i = i + 1
-            port(i) = str
+            port(i) = portName
         Next
 
         temp1 = port(1)
@@ -962,15 +962,15 @@ erroris1:
             ListBox2.Items.Add("Available Ports:")
         End If
 
-        Dim str As String
+        Dim portName As String
 
-        For Each str In System.IO.Ports.SerialPort.GetPortNames()
-            temp1 = "   {0}" & str
+        For Each portName In System.IO.Ports.SerialPort.GetPortNames()
+            temp1 = "   {0}" & portName
             If CheckBox1.Checked = True Then
                 ListBox2.Items.Add(temp1)
             End If
             i = i + 1
-            port(i) = str
+            port(i) = portName
         Next
 
         temp1 = port(1)
@@ -1012,20 +1012,19 @@ erroris1:
         End If
 
         Dim eol As String
-        Dim str74 As String : Dim fullName As String
-        fullName = "ctcap.txt"
+        Dim filename As String
+        filename = "ctcap.txt"
         If CheckBox1.Checked Then
-            fullName = "testctcap.txt"
+            filename = "testctcap.txt"
         End If
         Dim newStreamWriter As System.IO.StreamWriter
         eol = vbCrLf
 
         Try
-            newStreamWriter = New System.IO.StreamWriter(FileNameS & fullName)
+            newStreamWriter = New System.IO.StreamWriter(FileNameS & filename)
             ' Writes st2(1) to st2(17), the sync line plus 16 readings, replacing the file.
             For i = 1 To 17
-                str74 = st2(i) & eol
-                newStreamWriter.Write(str74)
+                newStreamWriter.Write(st2(i) & eol)
             Next
             newStreamWriter.Flush()
             newStreamWriter.Close()
