@@ -1,5 +1,5 @@
 /* Stand-in for the modem lines that a pseudo-terminal lacks. Preloaded (LD_PRELOAD) by stubs/meter into the
-   program that opens the meter's line, it makes TIOCMGET, TIOCMSET, TIOCMBIS and TIOCMBIC succeed where the
+   program that opens the meter's line, it makes TIOCMGET and TIOCMSET succeed where the
    device answers ENOTTY, keeping the line bits that were set; every other call goes through unchanged. */
 #define _GNU_SOURCE
 #include <dlfcn.h>
@@ -24,8 +24,6 @@ int ioctl(int fd, unsigned long request, ...)
     switch (request) {
     case TIOCMGET: *bits = lines; return 0;
     case TIOCMSET: lines = *bits; return 0;
-    case TIOCMBIS: lines |= *bits; return 0;
-    case TIOCMBIC: lines &= ~*bits; return 0;
     }
     return result;
 }
